@@ -65,7 +65,7 @@ Module Helper
         Return preview.GetPreviewPageInfo().Select(Function(p) CType(p.Image, Bitmap)).FirstOrDefault()
     End Function
 
-    ' Starts a timer that answers the next dialog with the button named, and returns the dialog.
+    ' Starts a timer that answers the next dialog with the button named; the list returned gets that dialog.
     Function Answer(button As String) As List(Of Form)
         Dim answered As New List(Of Form)
         Dim t As New Timer With {.Interval = 500}
