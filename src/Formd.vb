@@ -192,11 +192,19 @@ Public Class Formd
         Loop
 900:
         FileClose(1)
+        g.Dispose()
+        p9.Dispose()
+        SB.Dispose()
+        font20.Dispose()
         Exit Sub
 
 L10:
 
         FileClose(1)
+        g.Dispose()
+        p9.Dispose()
+        SB.Dispose()
+        font20.Dispose()
         MsgBox("HPGL.DATが存在しないか使用中です。")
         ' Closes this form when the file cannot be drawn.
         MyBase.Dispose()
@@ -256,8 +264,8 @@ L10:
 
     ''' <summary>
     ''' Same parser as OUT1, but drawn on the printer page. There is no error handler here, so a
-    ''' missing or malformed file raises out of Print. HasMorePages is never set, so the output is
-    ''' always a single page.
+    ''' missing or malformed file raises out of Print, after hpgl.dat is closed. HasMorePages is
+    ''' never set, so the output is always a single page.
     ''' </summary>
     Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
         Dim what As String
@@ -286,131 +294,137 @@ L10:
 
         FileOpen(1, aa + "\hpgl.dat", OpenMode.Input)
 
-        Do Until EOF(1)
-            what = LineInput(1)
-            gg1 = InStr(what, ",")
-            gg2 = InStr(what, ";")
-            gg3 = InStr(what, Chr(3))
-            Module1.a = Mid(what, 1, 2)
+        Try
+            Do Until EOF(1)
+                what = LineInput(1)
+                gg1 = InStr(what, ",")
+                gg2 = InStr(what, ";")
+                gg3 = InStr(what, Chr(3))
+                Module1.a = Mid(what, 1, 2)
 
 
-            If gg1 = 0 Then
-                If gg2 = 0 Then
-                    gg = Mid(what, 3, gg3 - 3)
+                If gg1 = 0 Then
+                    If gg2 = 0 Then
+                        gg = Mid(what, 3, gg3 - 3)
+                    Else
+                        gg = Mid(what, 3, gg2 - 3)
+                    End If
                 Else
-                    gg = Mid(what, 3, gg2 - 3)
+                    gg = Mid(what, 3, gg1 - 3)
+                    gg9 = Mid(what, gg1 + 1, gg2 - gg1 - 1)
                 End If
-            Else
-                gg = Mid(what, 3, gg1 - 3)
-                gg9 = Mid(what, gg1 + 1, gg2 - gg1 - 1)
-            End If
 
-            Select Case Module1.a
-                Case "SC"
-                    j1 = InStr(gg9, ",")
-                    j2 = InStr(j1 + 1, gg9, ",")
-                    r = Val(gg)
-                    p0 = Val(Mid(gg9, 1, j1 - 1))
-                    p = Val(Mid(gg9, j1 + 1, j2 - j1 - 1))
-                    q0 = Val(Mid(gg9, j2 + 1, Len(gg9) - j2))
+                Select Case Module1.a
+                    Case "SC"
+                        j1 = InStr(gg9, ",")
+                        j2 = InStr(j1 + 1, gg9, ",")
+                        r = Val(gg)
+                        p0 = Val(Mid(gg9, 1, j1 - 1))
+                        p = Val(Mid(gg9, j1 + 1, j2 - j1 - 1))
+                        q0 = Val(Mid(gg9, j2 + 1, Len(gg9) - j2))
 
-                    hirix = 648 / (p0 - r)
-                    hiriy = 400 / (q0 - p)
-                    e.Graphics.TranslateTransform(-r * hirix, -p * hiriy)
+                        hirix = 648 / (p0 - r)
+                        hiriy = 400 / (q0 - p)
+                        e.Graphics.TranslateTransform(-r * hirix, -p * hiriy)
 
-                Case "SP"
-                    ' Ends reading here in the same way that GoTo 900 does in OUT1.
-                    If gg = "0" Then Exit Do
-                    rr0 = 0
-                    rr1 = 0
-                    rr2 = 0
-                    If gg = "12" Then
-                        If Val(gg9) = 1 Then
-                            rr2 = 255
-                        ElseIf Val(gg9) = 2 Then
-                            rr1 = 255
-                        ElseIf Val(gg9) = 3 Then
-                            rr1 = 255
-                            rr2 = 255
-                        ElseIf Val(gg9) = 4 Then
-                            rr0 = 255
-                        ElseIf Val(gg9) = 5 Then
-                            rr0 = 255
-                            rr2 = 255
-                        ElseIf Val(gg9) = 6 Then
-                            rr0 = 255
-                            rr1 = 255
-                        ElseIf Val(gg9) = 7 Then
-                            rr0 = 255
-                            rr1 = 255
-                            rr2 = 255
-                        ElseIf Val(gg9) = 16 Then
-                            rr0 = 255
-                            rr1 = 128
+                    Case "SP"
+                        ' Ends reading here in the same way that GoTo 900 does in OUT1.
+                        If gg = "0" Then Exit Do
+                        rr0 = 0
+                        rr1 = 0
+                        rr2 = 0
+                        If gg = "12" Then
+                            If Val(gg9) = 1 Then
+                                rr2 = 255
+                            ElseIf Val(gg9) = 2 Then
+                                rr1 = 255
+                            ElseIf Val(gg9) = 3 Then
+                                rr1 = 255
+                                rr2 = 255
+                            ElseIf Val(gg9) = 4 Then
+                                rr0 = 255
+                            ElseIf Val(gg9) = 5 Then
+                                rr0 = 255
+                                rr2 = 255
+                            ElseIf Val(gg9) = 6 Then
+                                rr0 = 255
+                                rr1 = 255
+                            ElseIf Val(gg9) = 7 Then
+                                rr0 = 255
+                                rr1 = 255
+                                rr2 = 255
+                            ElseIf Val(gg9) = 16 Then
+                                rr0 = 255
+                                rr1 = 128
 
-                        ElseIf Val(gg9) = 20 Then
-                            rr0 = 128
-                            rr1 = 128
-                            rr2 = 128
-                        ElseIf Val(gg9) = 8 Then
-                            rr0 = 224
-                            rr1 = 224
-                            rr2 = 224
-                        ElseIf Val(gg9) = 14 Then
-                            rr0 = 255
-                            rr1 = 255
-                            rr2 = 192
-                        ElseIf Val(gg9) = 21 Then
-                            rr0 = 224
-                            rr1 = 224
-                            rr2 = 224
+                            ElseIf Val(gg9) = 20 Then
+                                rr0 = 128
+                                rr1 = 128
+                                rr2 = 128
+                            ElseIf Val(gg9) = 8 Then
+                                rr0 = 224
+                                rr1 = 224
+                                rr2 = 224
+                            ElseIf Val(gg9) = 14 Then
+                                rr0 = 255
+                                rr1 = 255
+                                rr2 = 192
+                            ElseIf Val(gg9) = 21 Then
+                                rr0 = 224
+                                rr1 = 224
+                                rr2 = 224
+                            End If
+                            p9.Color = ColorTranslator.FromOle(RGB(rr0, rr1, rr2))
+                            SB.Color = ColorTranslator.FromOle(RGB(rr0, rr1, rr2))
+                        Else
+                            p9.Width = Val(gg)
                         End If
-                        p9.Color = ColorTranslator.FromOle(RGB(rr0, rr1, rr2))
-                        SB.Color = ColorTranslator.FromOle(RGB(rr0, rr1, rr2))
-                    Else
-                        p9.Width = Val(gg)
-                    End If
 
-                Case "LT"
-                Case "PU"
-                    p1 = Val(gg) * hirix
-                    q1 = (q0 + p - Val(gg9)) * hiriy
-                Case "PD"
-                    p2 = Val(gg) * hirix
-                    q2 = (q0 + p - Val(gg9)) * hiriy
-                    e.Graphics.DrawLine(p9, p1, q1, p2, q2)
-                    p1 = p2
-                    q1 = q2
-                Case "CI"
-                    r = Val(gg)
-                    e.Graphics.DrawEllipse(p9, p1 - r, q1 - r, 2 * r, 2 * r)
-                Case "SI"
-                    shir = Val(gg) * 40 * 0.5
-                Case "DI"
-                    If gg = "1" And gg9 = "0" Then
-                        kaku = 0
-                    ElseIf gg = "0" And gg9 = "1" Then
-                        kaku = 90
-                    End If
-                Case "LB"
-                    If kaku = 0 Then
-                        e.Graphics.DrawString(gg, font20, SB, p1 - shir / 2, q1 - shir)
-                    Else
-                        e.Graphics.TranslateTransform(p1, q1)
-                        e.Graphics.RotateTransform(-kaku)
-                        e.Graphics.DrawString(gg, font20, SB, 0, 0)
-                        e.Graphics.RotateTransform(kaku)
-                        e.Graphics.TranslateTransform(-p1, -q1)
+                    Case "LT"
+                    Case "PU"
+                        p1 = Val(gg) * hirix
+                        q1 = (q0 + p - Val(gg9)) * hiriy
+                    Case "PD"
+                        p2 = Val(gg) * hirix
+                        q2 = (q0 + p - Val(gg9)) * hiriy
+                        e.Graphics.DrawLine(p9, p1, q1, p2, q2)
+                        p1 = p2
+                        q1 = q2
+                    Case "CI"
+                        r = Val(gg)
+                        e.Graphics.DrawEllipse(p9, p1 - r, q1 - r, 2 * r, 2 * r)
+                    Case "SI"
+                        shir = Val(gg) * 40 * 0.5
+                    Case "DI"
+                        If gg = "1" And gg9 = "0" Then
+                            kaku = 0
+                        ElseIf gg = "0" And gg9 = "1" Then
+                            kaku = 90
+                        End If
+                    Case "LB"
+                        If kaku = 0 Then
+                            e.Graphics.DrawString(gg, font20, SB, p1 - shir / 2, q1 - shir)
+                        Else
+                            e.Graphics.TranslateTransform(p1, q1)
+                            e.Graphics.RotateTransform(-kaku)
+                            e.Graphics.DrawString(gg, font20, SB, 0, 0)
+                            e.Graphics.RotateTransform(kaku)
+                            e.Graphics.TranslateTransform(-p1, -q1)
 
-                        kaku = 0
-                    End If
-                Case "NR"
-                    Exit Do
-            End Select
-            gg = ""
-            gg9 = ""
-        Loop
-        FileClose(1)
+                            kaku = 0
+                        End If
+                    Case "NR"
+                        Exit Do
+                End Select
+                gg = ""
+                gg9 = ""
+            Loop
+        Finally
+            FileClose(1)
+            p9.Dispose()
+            SB.Dispose()
+            font20.Dispose()
+        End Try
 
     End Sub
 End Class

@@ -42,6 +42,18 @@ Public Class FormdTest
         Next
     End Sub
 
+    ' A malformed line raises out of Print, and hpgl.dat is closed all the same: the next print draws it.
+    <Fact>
+    Public Sub MalformedLineRaisesOutOfPrintAndClosesTheFile()
+        Dim f = Shown(RedLine)
+        IO.File.WriteAllText(IO.Path.Combine(aa, "hpgl.dat"), "PU100,400")
+        Assert.ThrowsAny(Of ArgumentException)(Function() Printed(f))
+        IO.File.WriteAllText(IO.Path.Combine(aa, "hpgl.dat"), RedLine.Replace(" ", vbLf))
+        Dim page = Printed(f)
+        f.Dispose()
+        Assert.Equal(Red, page.GetPixel(324, 200).ToArgb())
+    End Sub
+
     ' SC100,1100,200,1000 maps x to (x - 100) * 0.648 and y to (1000 - y) * 0.5: the line from 600,900 to
     ' 900,900 runs from 324,50 to 518,50.
     <Fact>
