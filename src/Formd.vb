@@ -7,29 +7,30 @@ Public Class Formd
     ''' between the comma and ';', so a line with a comma must also have a ';'.
     ''' </summary>
     Private Sub OUT1()
-        Dim what As String
-        Dim gg As String
-        Dim gg9 As String
-        Dim p1 As Single
-        Dim q1 As Single
-        Dim p2 As Single
-        Dim q2 As Single
-        Dim p As Single
-        Dim q0 As Single
-        Dim p0 As Single
-        Dim r As Single
-        Dim rr0 As Integer
-        Dim rr1 As Integer
-        Dim rr2 As Integer
-        Dim gg1 As Integer
-        Dim gg2 As Integer
-        Dim gg3 As Integer
-        Dim shir As Single
+        Dim lineText As String
+        Dim firstArg As String
+        Dim secondArg As String
+        Dim penX As Single
+        Dim penY As Single
+        Dim toX As Single
+        Dim toY As Single
+        Dim yMin As Single
+        Dim yMax As Single
+        Dim xMax As Single
+        Dim xMin As Single
+        Dim radius As Single
+        Dim red As Integer
+        Dim green As Integer
+        Dim blue As Integer
+        Dim commaPos As Integer
+        Dim semicolonPos As Integer
+        Dim etxPos As Integer
+        Dim labelShift As Single
         Dim kaku As Single
 
-        Dim p9 = New Pen(Color.Black)
-        Dim SB = New SolidBrush(Color.Blue)
-        Dim font20 = New Font("ＭＳ 明朝", 9)
+        Dim linePen = New Pen(Color.Black)
+        Dim textBrush = New SolidBrush(Color.Blue)
+        Dim labelFont = New Font("ＭＳ 明朝", 9)
 
         ' A new Graphics is made on each call, so translations from earlier calls do not carry
         ' over. The drawing is not retained, and a repaint of the box erases it.
@@ -42,143 +43,142 @@ Public Class Formd
         FileOpen(1, aa + "\hpgl.dat", OpenMode.Input)
 
         Do Until EOF(1)
-            what = LineInput(1)
-            gg1 = InStr(what, ",")
-            gg2 = InStr(what, ";")
-            gg3 = InStr(what, Chr(3))
-            Module1.a = Mid(what, 1, 2)
+            lineText = LineInput(1)
+            commaPos = InStr(lineText, ",")
+            semicolonPos = InStr(lineText, ";")
+            etxPos = InStr(lineText, Chr(3))
+            Module1.a = Mid(lineText, 1, 2)
 
 
-            If gg1 = 0 Then
-                If gg2 = 0 Then
-                    gg = Mid(what, 3, gg3 - 3)
+            If commaPos = 0 Then
+                If semicolonPos = 0 Then
+                    firstArg = Mid(lineText, 3, etxPos - 3)
                 Else
-                    gg = Mid(what, 3, gg2 - 3)
+                    firstArg = Mid(lineText, 3, semicolonPos - 3)
                 End If
             Else
-                gg = Mid(what, 3, gg1 - 3)
-                gg9 = Mid(what, gg1 + 1, gg2 - gg1 - 1)
+                firstArg = Mid(lineText, 3, commaPos - 3)
+                secondArg = Mid(lineText, commaPos + 1, semicolonPos - commaPos - 1)
             End If
 
             Select Case Module1.a
                 ' SCxmin,xmax,ymin,ymax maps the plot onto 648 x 400. For example, SC0,1000,0,800
                 ' gives hirix 0.648 and hiriy 0.5.
                 Case "SC"
-                    j1 = InStr(gg9, ",")
-                    j2 = InStr(j1 + 1, gg9, ",")
-                    r = Val(gg)
-                    p0 = Val(Mid(gg9, 1, j1 - 1))
-                    p = Val(Mid(gg9, j1 + 1, j2 - j1 - 1))
-                    q0 = Val(Mid(gg9, j2 + 1, Len(gg9) - j2))
+                    j1 = InStr(secondArg, ",")
+                    j2 = InStr(j1 + 1, secondArg, ",")
+                    xMin = Val(firstArg)
+                    xMax = Val(Mid(secondArg, 1, j1 - 1))
+                    yMin = Val(Mid(secondArg, j1 + 1, j2 - j1 - 1))
+                    yMax = Val(Mid(secondArg, j2 + 1, Len(secondArg) - j2))
 
-                    hirix = 648 / (p0 - r)
-                    hiriy = 400 / (q0 - p)
+                    hirix = 648 / (xMax - xMin)
+                    hiriy = 400 / (yMax - yMin)
 
                     ' Moves xmin to the left edge. Each further SC line adds another translation
                     ' on top of this one.
-                    g.TranslateTransform(-r * hirix, -p * hiriy)
+                    g.TranslateTransform(-xMin * hirix, -yMin * hiriy)
 
                 Case "SP"
                     ' SP0 ends the drawing, and the rest of the file is ignored.
-                    If gg = "0" Then GoTo 900
-                    rr0 = 0
-                    rr1 = 0
-                    rr2 = 0
+                    If firstArg = "0" Then GoTo 900
+                    red = 0
+                    green = 0
+                    blue = 0
                     ' SP12,n picks the colour for both the pen and the text brush. A number not
                     ' listed gives black. Any other SP value sets the pen width instead.
-                    If gg = "12" Then
-                        If Val(gg9) = 1 Then
-                            rr2 = 255
-                        ElseIf Val(gg9) = 2 Then
-                            rr1 = 255
-                        ElseIf Val(gg9) = 3 Then
-                            rr1 = 255
-                            rr2 = 255
-                        ElseIf Val(gg9) = 4 Then
-                            rr0 = 255
-                        ElseIf Val(gg9) = 5 Then
-                            rr0 = 255
-                            rr2 = 255
-                        ElseIf Val(gg9) = 6 Then
-                            rr0 = 255
-                            rr1 = 255
-                        ElseIf Val(gg9) = 7 Then
-                            rr0 = 255
-                            rr1 = 255
-                            rr2 = 255
-                        ElseIf Val(gg9) = 16 Then
-                            rr0 = 255
-                            rr1 = 128
-                        ElseIf Val(gg9) = 20 Then
-                            rr0 = 128
-                            rr1 = 128
-                            rr2 = 128
-                        ElseIf Val(gg9) = 8 Then
-                            rr0 = 224
-                            rr1 = 224
-                            rr2 = 224
-                        ElseIf Val(gg9) = 14 Then
-                            rr0 = 255
-                            rr1 = 255
-                            rr2 = 192
-                        ElseIf Val(gg9) = 21 Then
-                            rr0 = 224
-                            rr1 = 224
-                            rr2 = 224
+                    If firstArg = "12" Then
+                        If Val(secondArg) = 1 Then
+                            blue = 255
+                        ElseIf Val(secondArg) = 2 Then
+                            green = 255
+                        ElseIf Val(secondArg) = 3 Then
+                            green = 255
+                            blue = 255
+                        ElseIf Val(secondArg) = 4 Then
+                            red = 255
+                        ElseIf Val(secondArg) = 5 Then
+                            red = 255
+                            blue = 255
+                        ElseIf Val(secondArg) = 6 Then
+                            red = 255
+                            green = 255
+                        ElseIf Val(secondArg) = 7 Then
+                            red = 255
+                            green = 255
+                            blue = 255
+                        ElseIf Val(secondArg) = 16 Then
+                            red = 255
+                            green = 128
+                        ElseIf Val(secondArg) = 20 Then
+                            red = 128
+                            green = 128
+                            blue = 128
+                        ElseIf Val(secondArg) = 8 Then
+                            red = 224
+                            green = 224
+                            blue = 224
+                        ElseIf Val(secondArg) = 14 Then
+                            red = 255
+                            green = 255
+                            blue = 192
+                        ElseIf Val(secondArg) = 21 Then
+                            red = 224
+                            green = 224
+                            blue = 224
                         End If
                         ' RGB puts red in the low byte, which is the OLE order that FromOle
                         ' expects.
-                        p9.Color = ColorTranslator.FromOle(RGB(rr0, rr1, rr2))
-                        SB.Color = ColorTranslator.FromOle(RGB(rr0, rr1, rr2))
+                        linePen.Color = ColorTranslator.FromOle(RGB(red, green, blue))
+                        textBrush.Color = ColorTranslator.FromOle(RGB(red, green, blue))
                     Else
-                        p9.Width = Val(gg)
+                        linePen.Width = Val(firstArg)
                     End If
 
                 Case "LT"
                 Case "PU"
-                    p1 = Val(gg) * hirix
+                    penX = Val(firstArg) * hirix
                     ' Flips y so that ymax is at the top. With the SC translation, y = ymax lands
-                    ' at 0 and y = ymin lands at (q0 - p) * hiriy = 400.
-                    q1 = (q0 + p - Val(gg9)) * hiriy
+                    ' at 0 and y = ymin lands at (yMax - yMin) * hiriy = 400.
+                    penY = (yMax + yMin - Val(secondArg)) * hiriy
                 Case "PD"
-                    p2 = Val(gg) * hirix
-                    q2 = (q0 + p - Val(gg9)) * hiriy
+                    toX = Val(firstArg) * hirix
+                    toY = (yMax + yMin - Val(secondArg)) * hiriy
                     ' PD draws from the current point and then makes the end point the new current
                     ' point, so consecutive PD lines form a polyline.
-                    g.DrawLine(p9, p1, q1, p2, q2)
-                    p1 = p2
-                    q1 = q2
+                    g.DrawLine(linePen, penX, penY, toX, toY)
+                    penX = toX
+                    penY = toY
                 Case "CI"
-                    ' The radius is used as given, without being multiplied by hirix. This reuses
-                    ' r, since SC has already applied its translation.
-                    r = Val(gg)
-                    g.DrawEllipse(p9, p1 - r, q1 - r, 2 * r, 2 * r)
+                    ' The radius is used as given, without being multiplied by hirix.
+                    radius = Val(firstArg)
+                    g.DrawEllipse(linePen, penX - radius, penY - radius, 2 * radius, 2 * radius)
                 Case "SI"
                     ' For example, SI0.3 gives 6. The label is shifted left by half of this and up
                     ' by all of it.
-                    shir = Val(gg) * 40 * 0.5
+                    labelShift = Val(firstArg) * 40 * 0.5
                 Case "DI"
                     ' DI1,0 means horizontal and DI0,1 means 90 degrees. Other values leave the
                     ' angle unchanged.
-                    If gg = "1" And gg9 = "0" Then
+                    If firstArg = "1" And secondArg = "0" Then
                         kaku = 0
-                    ElseIf gg = "0" And gg9 = "1" Then
+                    ElseIf firstArg = "0" And secondArg = "1" Then
                         kaku = 90
                     End If
                 Case "LB"
                     ' Label text stops at the first comma or ';'.
                     If kaku = 0 Then
-                        g.DrawString(gg, font20, SB, p1 - shir / 2, q1 - shir)
+                        g.DrawString(firstArg, labelFont, textBrush, penX - labelShift / 2, penY - labelShift)
                     Else
-                        g.TranslateTransform(p1, q1)
+                        g.TranslateTransform(penX, penY)
                         ' The y axis points down, so a negative angle turns the text
                         ' counter-clockwise on screen.
                         g.RotateTransform(-kaku)
-                        g.DrawString(gg, font20, SB, 0, 0)
+                        g.DrawString(firstArg, labelFont, textBrush, 0, 0)
                         ' Undone in reverse order so the SC translation is restored for the
                         ' following commands.
                         g.RotateTransform(kaku)
-                        g.TranslateTransform(-p1, -q1)
+                        g.TranslateTransform(-penX, -penY)
 
                         ' A rotation applies to one label only.
                         kaku = 0
@@ -187,24 +187,24 @@ Public Class Formd
                     Exit Do
             End Select
             ' Cleared so that a line without a comma does not reuse the previous second argument.
-            gg = ""
-            gg9 = ""
+            firstArg = ""
+            secondArg = ""
         Loop
 900:
         FileClose(1)
         g.Dispose()
-        p9.Dispose()
-        SB.Dispose()
-        font20.Dispose()
+        linePen.Dispose()
+        textBrush.Dispose()
+        labelFont.Dispose()
         Exit Sub
 
 L10:
 
         FileClose(1)
         g.Dispose()
-        p9.Dispose()
-        SB.Dispose()
-        font20.Dispose()
+        linePen.Dispose()
+        textBrush.Dispose()
+        labelFont.Dispose()
         MsgBox("HPGL.DATが存在しないか使用中です。")
         ' Closes this form when the file cannot be drawn.
         MyBase.Dispose()
@@ -268,162 +268,163 @@ L10:
     ''' never set, so the output is always a single page.
     ''' </summary>
     Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
-        Dim what As String
-        Dim gg As String
-        Dim gg9 As String
-        Dim p1 As Single
-        Dim q1 As Single
-        Dim p2 As Single
-        Dim q2 As Single
-        Dim p As Single
-        Dim q0 As Single
-        Dim p0 As Single
-        Dim r As Single
-        Dim rr0 As Integer
-        Dim rr1 As Integer
-        Dim rr2 As Integer
-        Dim gg1 As Integer
-        Dim gg2 As Integer
-        Dim gg3 As Integer
-        Dim shir As Single
+        Dim lineText As String
+        Dim firstArg As String
+        Dim secondArg As String
+        Dim penX As Single
+        Dim penY As Single
+        Dim toX As Single
+        Dim toY As Single
+        Dim yMin As Single
+        Dim yMax As Single
+        Dim xMax As Single
+        Dim xMin As Single
+        Dim radius As Single
+        Dim red As Integer
+        Dim green As Integer
+        Dim blue As Integer
+        Dim commaPos As Integer
+        Dim semicolonPos As Integer
+        Dim etxPos As Integer
+        Dim labelShift As Single
         Dim kaku As Single
 
-        Dim p9 = New Pen(Color.Black)
-        Dim SB = New SolidBrush(Color.Blue)
-        Dim font20 = New Font("ＭＳ 明朝", 9)
+        Dim linePen = New Pen(Color.Black)
+        Dim textBrush = New SolidBrush(Color.Blue)
+        Dim labelFont = New Font("ＭＳ 明朝", 9)
 
         FileOpen(1, aa + "\hpgl.dat", OpenMode.Input)
 
         Try
             Do Until EOF(1)
-                what = LineInput(1)
-                gg1 = InStr(what, ",")
-                gg2 = InStr(what, ";")
-                gg3 = InStr(what, Chr(3))
-                Module1.a = Mid(what, 1, 2)
+                lineText = LineInput(1)
+                commaPos = InStr(lineText, ",")
+                semicolonPos = InStr(lineText, ";")
+                etxPos = InStr(lineText, Chr(3))
+                Module1.a = Mid(lineText, 1, 2)
 
 
-                If gg1 = 0 Then
-                    If gg2 = 0 Then
-                        gg = Mid(what, 3, gg3 - 3)
+                If commaPos = 0 Then
+                    If semicolonPos = 0 Then
+                        firstArg = Mid(lineText, 3, etxPos - 3)
                     Else
-                        gg = Mid(what, 3, gg2 - 3)
+                        firstArg = Mid(lineText, 3, semicolonPos - 3)
                     End If
                 Else
-                    gg = Mid(what, 3, gg1 - 3)
-                    gg9 = Mid(what, gg1 + 1, gg2 - gg1 - 1)
+                    firstArg = Mid(lineText, 3, commaPos - 3)
+                    secondArg = Mid(lineText, commaPos + 1, semicolonPos - commaPos - 1)
                 End If
 
                 Select Case Module1.a
                     Case "SC"
-                        j1 = InStr(gg9, ",")
-                        j2 = InStr(j1 + 1, gg9, ",")
-                        r = Val(gg)
-                        p0 = Val(Mid(gg9, 1, j1 - 1))
-                        p = Val(Mid(gg9, j1 + 1, j2 - j1 - 1))
-                        q0 = Val(Mid(gg9, j2 + 1, Len(gg9) - j2))
+                        j1 = InStr(secondArg, ",")
+                        j2 = InStr(j1 + 1, secondArg, ",")
+                        xMin = Val(firstArg)
+                        xMax = Val(Mid(secondArg, 1, j1 - 1))
+                        yMin = Val(Mid(secondArg, j1 + 1, j2 - j1 - 1))
+                        yMax = Val(Mid(secondArg, j2 + 1, Len(secondArg) - j2))
 
-                        hirix = 648 / (p0 - r)
-                        hiriy = 400 / (q0 - p)
-                        e.Graphics.TranslateTransform(-r * hirix, -p * hiriy)
+                        hirix = 648 / (xMax - xMin)
+                        hiriy = 400 / (yMax - yMin)
+                        e.Graphics.TranslateTransform(-xMin * hirix, -yMin * hiriy)
 
                     Case "SP"
                         ' Ends reading here in the same way that GoTo 900 does in OUT1.
-                        If gg = "0" Then Exit Do
-                        rr0 = 0
-                        rr1 = 0
-                        rr2 = 0
-                        If gg = "12" Then
-                            If Val(gg9) = 1 Then
-                                rr2 = 255
-                            ElseIf Val(gg9) = 2 Then
-                                rr1 = 255
-                            ElseIf Val(gg9) = 3 Then
-                                rr1 = 255
-                                rr2 = 255
-                            ElseIf Val(gg9) = 4 Then
-                                rr0 = 255
-                            ElseIf Val(gg9) = 5 Then
-                                rr0 = 255
-                                rr2 = 255
-                            ElseIf Val(gg9) = 6 Then
-                                rr0 = 255
-                                rr1 = 255
-                            ElseIf Val(gg9) = 7 Then
-                                rr0 = 255
-                                rr1 = 255
-                                rr2 = 255
-                            ElseIf Val(gg9) = 16 Then
-                                rr0 = 255
-                                rr1 = 128
+                        If firstArg = "0" Then Exit Do
+                        red = 0
+                        green = 0
+                        blue = 0
+                        If firstArg = "12" Then
+                            If Val(secondArg) = 1 Then
+                                blue = 255
+                            ElseIf Val(secondArg) = 2 Then
+                                green = 255
+                            ElseIf Val(secondArg) = 3 Then
+                                green = 255
+                                blue = 255
+                            ElseIf Val(secondArg) = 4 Then
+                                red = 255
+                            ElseIf Val(secondArg) = 5 Then
+                                red = 255
+                                blue = 255
+                            ElseIf Val(secondArg) = 6 Then
+                                red = 255
+                                green = 255
+                            ElseIf Val(secondArg) = 7 Then
+                                red = 255
+                                green = 255
+                                blue = 255
+                            ElseIf Val(secondArg) = 16 Then
+                                red = 255
+                                green = 128
 
-                            ElseIf Val(gg9) = 20 Then
-                                rr0 = 128
-                                rr1 = 128
-                                rr2 = 128
-                            ElseIf Val(gg9) = 8 Then
-                                rr0 = 224
-                                rr1 = 224
-                                rr2 = 224
-                            ElseIf Val(gg9) = 14 Then
-                                rr0 = 255
-                                rr1 = 255
-                                rr2 = 192
-                            ElseIf Val(gg9) = 21 Then
-                                rr0 = 224
-                                rr1 = 224
-                                rr2 = 224
+                            ElseIf Val(secondArg) = 20 Then
+                                red = 128
+                                green = 128
+                                blue = 128
+                            ElseIf Val(secondArg) = 8 Then
+                                red = 224
+                                green = 224
+                                blue = 224
+                            ElseIf Val(secondArg) = 14 Then
+                                red = 255
+                                green = 255
+                                blue = 192
+                            ElseIf Val(secondArg) = 21 Then
+                                red = 224
+                                green = 224
+                                blue = 224
                             End If
-                            p9.Color = ColorTranslator.FromOle(RGB(rr0, rr1, rr2))
-                            SB.Color = ColorTranslator.FromOle(RGB(rr0, rr1, rr2))
+                            linePen.Color = ColorTranslator.FromOle(RGB(red, green, blue))
+                            textBrush.Color = ColorTranslator.FromOle(RGB(red, green, blue))
                         Else
-                            p9.Width = Val(gg)
+                            linePen.Width = Val(firstArg)
                         End If
 
                     Case "LT"
                     Case "PU"
-                        p1 = Val(gg) * hirix
-                        q1 = (q0 + p - Val(gg9)) * hiriy
+                        penX = Val(firstArg) * hirix
+                        penY = (yMax + yMin - Val(secondArg)) * hiriy
                     Case "PD"
-                        p2 = Val(gg) * hirix
-                        q2 = (q0 + p - Val(gg9)) * hiriy
-                        e.Graphics.DrawLine(p9, p1, q1, p2, q2)
-                        p1 = p2
-                        q1 = q2
+                        toX = Val(firstArg) * hirix
+                        toY = (yMax + yMin - Val(secondArg)) * hiriy
+                        e.Graphics.DrawLine(linePen, penX, penY, toX, toY)
+                        penX = toX
+                        penY = toY
                     Case "CI"
-                        r = Val(gg)
-                        e.Graphics.DrawEllipse(p9, p1 - r, q1 - r, 2 * r, 2 * r)
+                        radius = Val(firstArg)
+                        e.Graphics.DrawEllipse(linePen, penX - radius, penY - radius, 2 * radius, 2 * radius)
                     Case "SI"
-                        shir = Val(gg) * 40 * 0.5
+                        labelShift = Val(firstArg) * 40 * 0.5
                     Case "DI"
-                        If gg = "1" And gg9 = "0" Then
+                        If firstArg = "1" And secondArg = "0" Then
                             kaku = 0
-                        ElseIf gg = "0" And gg9 = "1" Then
+                        ElseIf firstArg = "0" And secondArg = "1" Then
                             kaku = 90
                         End If
                     Case "LB"
                         If kaku = 0 Then
-                            e.Graphics.DrawString(gg, font20, SB, p1 - shir / 2, q1 - shir)
+                            e.Graphics.DrawString(firstArg, labelFont, textBrush, penX - labelShift / 2, penY - labelShift)
                         Else
-                            e.Graphics.TranslateTransform(p1, q1)
+                            e.Graphics.TranslateTransform(penX, penY)
                             e.Graphics.RotateTransform(-kaku)
-                            e.Graphics.DrawString(gg, font20, SB, 0, 0)
+                            e.Graphics.DrawString(firstArg, labelFont, textBrush, 0, 0)
                             e.Graphics.RotateTransform(kaku)
-                            e.Graphics.TranslateTransform(-p1, -q1)
+                            e.Graphics.TranslateTransform(-penX, -penY)
 
                             kaku = 0
                         End If
                     Case "NR"
                         Exit Do
                 End Select
-                gg = ""
-                gg9 = ""
+                firstArg = ""
+                secondArg = ""
             Loop
         Finally
             FileClose(1)
-            p9.Dispose()
-            SB.Dispose()
-            font20.Dispose()
+            linePen.Dispose()
+            textBrush.Dispose()
+            labelFont.Dispose()
         End Try
 
     End Sub
