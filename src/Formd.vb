@@ -6,7 +6,7 @@ Public Class Formd
     ''' command. The first argument runs up to a comma, a ';' or Chr(3). A second argument sits
     ''' between the comma and ';', so a line with a comma must also have a ';'.
     ''' </summary>
-    Private Sub OUT1()
+    Private Sub DrawHpgl()
         Dim lineText As String
         Dim firstArg As String
         Dim secondArg As String
@@ -38,8 +38,9 @@ Public Class Formd
 
         g.Clear(Color.White)
 
-        ' Any error, including a malformed line, jumps to L10 and shows the missing-file message.
-        On Error GoTo L10
+        ' Any error, including a malformed line, jumps to FileError and shows the missing-file
+        ' message.
+        On Error GoTo FileError
         FileOpen(1, aa + "\hpgl.dat", OpenMode.Input)
 
         Do Until EOF(1)
@@ -81,7 +82,7 @@ Public Class Formd
 
                 Case "SP"
                     ' SP0 ends the drawing, and the rest of the file is ignored.
-                    If firstArg = "0" Then GoTo 900
+                    If firstArg = "0" Then GoTo Done
                     red = 0
                     green = 0
                     blue = 0
@@ -190,7 +191,7 @@ Public Class Formd
             firstArg = ""
             secondArg = ""
         Loop
-900:
+Done:
         FileClose(1)
         g.Dispose()
         linePen.Dispose()
@@ -198,7 +199,7 @@ Public Class Formd
         labelFont.Dispose()
         Exit Sub
 
-L10:
+FileError:
 
         FileClose(1)
         g.Dispose()
@@ -236,7 +237,7 @@ L10:
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         ' After that, the box is redrawn about every 100 seconds while the timer runs.
         Timer1.Interval = 100000
-        OUT1()
+        DrawHpgl()
 
     End Sub
 
@@ -263,7 +264,7 @@ L10:
     End Sub
 
     ''' <summary>
-    ''' Same parser as OUT1, but drawn on the printer page. There is no error handler here, so a
+    ''' Same parser as DrawHpgl, but drawn on the printer page. There is no error handler here, so a
     ''' missing or malformed file raises out of Print, after hpgl.dat is closed. HasMorePages is
     ''' never set, so the output is always a single page.
     ''' </summary>
@@ -329,7 +330,7 @@ L10:
                         e.Graphics.TranslateTransform(-xMin * hirix, -yMin * hiriy)
 
                     Case "SP"
-                        ' Ends reading here in the same way that GoTo 900 does in OUT1.
+                        ' Ends reading here in the same way that GoTo Done does in DrawHpgl.
                         If firstArg = "0" Then Exit Do
                         red = 0
                         green = 0
