@@ -242,23 +242,17 @@ FileError:
     End Sub
 
     Private Sub MenuItem2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem2.Click
-        Dim result As System.Windows.Forms.DialogResult
         PageSetupDialog1.Document = PrintDocument1
-        result = PageSetupDialog1.ShowDialog()
-        If result = Windows.Forms.DialogResult.Cancel Then
-        Else
-            ' Prints straight after page setup unless the user cancels.
+        ' Prints straight after page setup unless the user cancels.
+        If PageSetupDialog1.ShowDialog() <> Windows.Forms.DialogResult.Cancel Then
             PrintDocument1.Print()
         End If
 
     End Sub
 
     Private Sub MenuItem3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem3.Click
-        Dim result As System.Windows.Forms.DialogResult
         PrintDialog1.Document = PrintDocument1
-        result = PrintDialog1.ShowDialog()
-        If result = Windows.Forms.DialogResult.Cancel Then
-        Else
+        If PrintDialog1.ShowDialog() <> Windows.Forms.DialogResult.Cancel Then
             PrintDocument1.Print()
         End If
     End Sub
